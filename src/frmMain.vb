@@ -4,7 +4,6 @@ Public Class frmMain
     Private Const MODULENAME As String = "frmMain"
 
     Public ComPort As New clsComPort
-    Private strError As String = ""
     Private bolPauseDisplay As Boolean = False
     Private strPausedData As String = ""
 
