@@ -109,11 +109,6 @@ Namespace Global.System.IO.Ports
             stmWrite.Flush()
         End Sub
 
-        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-            If disposing Then Close()
-            MyBase.Dispose(disposing)
-        End Sub
-
         Private Sub CheckOpen()
             If Not IsOpen Then Throw New InvalidOperationException("The port is closed.")
         End Sub
@@ -141,7 +136,7 @@ Namespace Global.System.IO.Ports
                     intCount = stmDevice.Read(btBuffer, 0, btBuffer.Length)
                     If intCount <= 0 Then Exit Do
                     SyncLock colOpenPorts
-                        If Not colOpenPorts.TryGetValue(strDevice, oPort) Then oPort = Nothing
+                        colOpenPorts.TryGetValue(strDevice, oPort)
                     End SyncLock
                     If oPort IsNot Nothing Then oPort.Receive(btBuffer, intCount)
                 Loop
