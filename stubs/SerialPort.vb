@@ -76,9 +76,11 @@ Namespace Global.System.IO.Ports
             SyncLock colOpenPorts
                 colOpenPorts(strPortName) = Me
             End SyncLock
-            Dim thdReader As New Threading.Thread(AddressOf ReadDevice)
+            Dim strDevice As String = strPortName
+            Dim stmDevice As IO.FileStream = stmRead
+            Dim thdReader As New Threading.Thread(Sub() ReadDevice(strDevice, stmDevice))
             thdReader.IsBackground = True
-            thdReader.Start(New Object() {strPortName, stmRead})
+            thdReader.Start()
         End Sub
 
         Public Sub Close()
@@ -124,10 +126,7 @@ Namespace Global.System.IO.Ports
         End Sub
 
         ' Runs on its own thread from Open until its stream is closed and one more read returns.
-        Private Shared Sub ReadDevice(ByVal state As Object)
-            Dim oState() As Object = state
-            Dim strDevice As String = oState(0)
-            Dim stmDevice As IO.FileStream = oState(1)
+        Private Shared Sub ReadDevice(ByVal strDevice As String, ByVal stmDevice As IO.FileStream)
             Dim btBuffer(4095) As Byte
             Dim intCount As Integer
             Dim oPort As SerialPort = Nothing
