@@ -15,6 +15,9 @@ Namespace Global.System.IO.Ports
         ' its stream is closed and still takes the next chunk that arrives, so each reader hands
         ' what it reads to whichever port is open on its device now.
         Private Shared ReadOnly colOpenPorts As New Collections.Generic.Dictionary(Of String, SerialPort)
+        ' One lock for each device file: its readers take turns, so its chunks are handed on in
+        ' the order they were read.
+        Private Shared ReadOnly colReadLocks As New Collections.Generic.Dictionary(Of String, Object)
 
         Private strPortName As String = "COM1"
         Private stmRead As IO.FileStream
@@ -73,12 +76,17 @@ Namespace Global.System.IO.Ports
             ' A missing device throws FileNotFoundException, an IOException, as the framework does.
             stmRead = New IO.FileStream(strPortName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite, 1)
             stmWrite = New IO.FileStream(strPortName, IO.FileMode.Open, IO.FileAccess.Write, IO.FileShare.ReadWrite, 1)
+            Dim objReadLock As Object
             SyncLock colOpenPorts
                 colOpenPorts(strPortName) = Me
+                If Not colReadLocks.TryGetValue(strPortName, objReadLock) Then
+                    objReadLock = New Object
+                    colReadLocks(strPortName) = objReadLock
+                End If
             End SyncLock
             Dim strDevice As String = strPortName
             Dim stmDevice As IO.FileStream = stmRead
-            Dim thdReader As New Threading.Thread(Sub() ReadDevice(strDevice, stmDevice))
+            Dim thdReader As New Threading.Thread(Sub() ReadDevice(strDevice, stmDevice, objReadLock))
             thdReader.IsBackground = True
             thdReader.Start()
         End Sub
@@ -126,18 +134,20 @@ Namespace Global.System.IO.Ports
         End Sub
 
         ' Runs on its own thread from Open until its stream is closed and one more read returns.
-        Private Shared Sub ReadDevice(ByVal strDevice As String, ByVal stmDevice As IO.FileStream)
+        Private Shared Sub ReadDevice(ByVal strDevice As String, ByVal stmDevice As IO.FileStream, ByVal objReadLock As Object)
             Dim btBuffer(4095) As Byte
             Dim intCount As Integer
             Dim oPort As SerialPort = Nothing
             Try
                 Do
-                    intCount = stmDevice.Read(btBuffer, 0, btBuffer.Length)
-                    If intCount <= 0 Then Exit Do
-                    SyncLock colOpenPorts
-                        colOpenPorts.TryGetValue(strDevice, oPort)
+                    SyncLock objReadLock
+                        intCount = stmDevice.Read(btBuffer, 0, btBuffer.Length)
+                        If intCount <= 0 Then Exit Do
+                        SyncLock colOpenPorts
+                            colOpenPorts.TryGetValue(strDevice, oPort)
+                        End SyncLock
+                        If oPort IsNot Nothing Then oPort.Receive(btBuffer, intCount)
                     End SyncLock
-                    If oPort IsNot Nothing Then oPort.Receive(btBuffer, intCount)
                 Loop
             Catch ex As Exception
                 ' The stream was closed, or the device went away: this reader ends.
