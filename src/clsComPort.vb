@@ -13,6 +13,7 @@ Public Class clsComPort
     Private bolBuffer As Boolean = False
     Private strFalseBuffer As String = ""
     Private strTrueBuffer As String = ""
+    Private ReadOnly objBufferLock As New Object
 
 
     Public Function ComPortAvailable(ByVal strPortname As String) As Boolean
@@ -103,15 +104,17 @@ Public Class clsComPort
             strResult = ""
             ' Flip first, so new bytes go to the other buffer while this one is handed back and
             ' emptied. Returns "" when nothing arrived.
-            If Not bolBuffer Then
-                bolBuffer = True
-                strResult = strFalseBuffer
-                strFalseBuffer = ""
-            Else
-                bolBuffer = False
-                strResult = strTrueBuffer
-                strTrueBuffer = ""
-            End If
+            SyncLock objBufferLock
+                If Not bolBuffer Then
+                    bolBuffer = True
+                    strResult = strFalseBuffer
+                    strFalseBuffer = ""
+                Else
+                    bolBuffer = False
+                    strResult = strTrueBuffer
+                    strTrueBuffer = ""
+                End If
+            End SyncLock
         Catch exce As Exception
             strError = MODULENAME & ".GetData:" & vbTab & exce.Message & vbTab & strError
         End Try
@@ -130,13 +133,15 @@ Public Class clsComPort
             If ComPort.BytesToRead > 0 Then
                 Do While ComPort.BytesToRead > 0
                     Dim btRec As Byte = ComPort.ReadByte
-                    If Not bolBuffer Then
-                        ' Chr maps each byte to one character on its own, so multi-byte text
-                        ' encodings are not put back together.
-                        strFalseBuffer &= Chr(btRec)
-                    Else
-                        strTrueBuffer &= Chr(btRec)
-                    End If
+                    SyncLock objBufferLock
+                        If Not bolBuffer Then
+                            ' Chr maps each byte to one character on its own, so multi-byte text
+                            ' encodings are not put back together.
+                            strFalseBuffer &= Chr(btRec)
+                        Else
+                            strTrueBuffer &= Chr(btRec)
+                        End If
+                    End SyncLock
                 Loop
             End If
         Catch exce As Exception

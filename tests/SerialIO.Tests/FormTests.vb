@@ -61,6 +61,19 @@ Public Class FormTests
                    oDevice.Send("second" & vbCrLf)
                    Assert.True(PumpUntil(Function() frm.TextBox.Text.Contains("second")))
                    Assert.Equal("first" & vbCrLf & "second" & vbCrLf, frm.TextBox.Text)
+
+                   ' Each byte is handed back once and in order, however GetData's calls fall among
+                   ' the bytes arriving.
+                   Dim strLines() As String = Enumerable.Range(0, 2000).Select(Function(i) i & vbCrLf).ToArray()
+                   Dim thdSend As New Threading.Thread(Sub() Array.ForEach(strLines, AddressOf oDevice.Send))
+                   thdSend.Start()
+                   Dim strAll As String = String.Concat(strLines)
+                   Dim strGot As String = ""
+                   Dim dteLimit As Date = Now.AddSeconds(10)
+                   Do While strGot.Length < strAll.Length And Now < dteLimit
+                       strGot &= frm.ComPort.GetData()
+                   Loop
+                   Assert.Equal(strAll, strGot)
                End Sub)
     End Sub
 
