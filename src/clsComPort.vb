@@ -71,7 +71,7 @@ Public Class clsComPort
             strTrueBuffer = ""
             ComPort.Open()
             bolResult = True
-        Catch enfe As System.IO.IOException
+        Catch enfe As Exception
             ' Errors are put in front of strError, so the newest message comes first.
             strError = MODULENAME & ".Open:" & vbTab & enfe.Message & vbTab & strError
         End Try

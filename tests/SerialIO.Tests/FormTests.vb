@@ -158,6 +158,13 @@ Public Class FormTests
                    frm.btnSend.PerformClick()
                    Assert.True(PumpUntil(Function() frm.lblError.Visible))
                    Assert.StartsWith("frmMain.btnSend_Click: ", frm.lblError.Text)
+
+                   ' A name that is no port, or a device that can't be opened, fails in the same way.
+                   For Each strName As String In {"", "/dev"}
+                       strError = ""
+                       Assert.False(New clsComPort().Open(strName))
+                       Assert.StartsWith("clsComPort.Open:" & vbTab, strError)
+                   Next
                End Sub)
     End Sub
 
