@@ -96,7 +96,7 @@ Namespace Global.System.IO.Ports
             SyncLock colOpenPorts
                 If colOpenPorts.ContainsKey(strPortName) AndAlso colOpenPorts(strPortName) Is Me Then colOpenPorts.Remove(strPortName)
             End SyncLock
-            stmRead.Dispose()
+            ' The read stream is closed by its reader (see ReadDevice).
             stmWrite.Dispose()
             stmRead = Nothing
             stmWrite = Nothing
@@ -133,13 +133,15 @@ Namespace Global.System.IO.Ports
             RaiseEvent DataReceived(Me, Nothing)
         End Sub
 
-        ' Runs on its own thread from Open until its stream is closed and one more read returns.
-        Private Shared Sub ReadDevice(ByVal strDevice As String, ByVal stmDevice As IO.FileStream, ByVal objReadLock As Object)
+        ' Runs on its own thread from Open until its port is closed and one more read returns, then
+        ' closes its stream. Closed by Close while Read waits, the stream's file handle could be
+        ' given to the next device opened, and this reader would take that device's data.
+        Private Sub ReadDevice(ByVal strDevice As String, ByVal stmDevice As IO.FileStream, ByVal objReadLock As Object)
             Dim btBuffer(4095) As Byte
             Dim intCount As Integer
             Dim oPort As SerialPort = Nothing
             Try
-                Do
+                Do While stmRead Is stmDevice
                     SyncLock objReadLock
                         intCount = stmDevice.Read(btBuffer, 0, btBuffer.Length)
                         If intCount <= 0 Then Exit Do
@@ -150,8 +152,9 @@ Namespace Global.System.IO.Ports
                     End SyncLock
                 Loop
             Catch ex As Exception
-                ' The stream was closed, or the device went away: this reader ends.
+                ' The device went away: this reader ends.
             End Try
+            stmDevice.Dispose()
         End Sub
 
     End Class
