@@ -59,7 +59,8 @@ Public Class frmMain
         Dim strData As String = ""
         Try
             ' The timer is stopped while a tick runs so that DoEvents below cannot start another
-            ' tick inside this one. It is switched back on only at the end of the Try block.
+            ' tick inside this one. It is switched back on at the end of the Try block, or after an
+            ' error is stored, so that the next tick shows it.
             Me.Timer.Enabled = False
             strData = Me.ComPort.GetData()
             If bolPauseDisplay = False Then
@@ -86,6 +87,7 @@ Public Class frmMain
             Me.Timer.Enabled = True
         Catch ex As Exception
             strError = "frmMain.Timer_Tick: " & ex.Message & vbCrLf & strError
+            Me.Timer.Enabled = True
         End Try
     End Sub
 
