@@ -646,7 +646,7 @@ Module mdlGlobals
     '   Convert a regular date to seconds
     '
     Public Function ConvertDateToSeconds(ByRef strCalledFrom As String, ByVal dteDate As Date, ByRef dblSeconds As Double) As Boolean
-        Dim dteWorkDate As Date = CDate(ZERO_DATE).ToUniversalTime    '1/1/2018 00:00:00.000
+        Dim dteWorkDate As Date = CDate(ZERO_DATE)    '1/1/2018 00:00:00.000
 
         Try
             dblSeconds = 0
@@ -729,7 +729,7 @@ Module mdlGlobals
         Dim dblSecondsToRemove As Double
 
         Try
-            dteDate = CDate(ZERO_DATE).ToUniversalTime    '1/1/2018 00:00:00.000
+            dteDate = DateTime.SpecifyKind(CDate(ZERO_DATE), DateTimeKind.Utc)    '1/1/2018 00:00:00.000
             ' The seconds are taken off in whole years, then months, then days, then hours, in the
             ' same order that ConvertDateToSeconds adds them. For example, 31,536,000 seconds
             ' removes exactly one year (2018) and lands on 1/1/2019.
@@ -767,9 +767,9 @@ Module mdlGlobals
             dblRemainingSeconds = dblRemainingSeconds Mod 60
             dteDate = dteDate.AddSeconds(Int(dblRemainingSeconds))
             dteDate = dteDate.AddMilliseconds(CInt(((dblRemainingSeconds - Int(dblRemainingSeconds)) * 1000)))
-            ' The result is built from a UTC-converted base and returned as local time, which
-            ' reverses the ToUniversalTime applied to ZERO_DATE.
-            dteDate = dteDate.ToLocalTime()
+            ' The result is counted on the clock of 1/1/2018. Moving it by that day's offset from
+            ' UTC gives the UTC time, which is returned as local time.
+            dteDate = dteDate.Add(CDate(ZERO_DATE).ToUniversalTime - CDate(ZERO_DATE)).ToLocalTime()
             Return True
 
         Catch ex As Exception

@@ -24,6 +24,21 @@ Public Class GlobalsTests
         Assert.Equal("20180315@134502123", strTimestamp)
         Assert.False(ConvertTimestampToSeconds("test", "2018-03-15 13:45", dblSeconds))
 
+        ' East of UTC the count still starts at local midnight on 1/1/2018, and in summer it is
+        ' an hour short of the clock.
+        Dim strZone As String = Environment.GetEnvironmentVariable("TZ")
+        Try
+            Environment.SetEnvironmentVariable("TZ", "Europe/Berlin")
+            TimeZoneInfo.ClearCachedData()
+            Assert.True(ConvertTimestampToSeconds("test", "20180715@120000123", dblSeconds))
+            Assert.Equal(16887600.123, dblSeconds, 3)
+            Assert.True(ConvertSecondstoTimestamp("test", dblSeconds, strTimestamp))
+            Assert.Equal("20180715@120000123", strTimestamp)
+        Finally
+            Environment.SetEnvironmentVariable("TZ", strZone)
+            TimeZoneInfo.ClearCachedData()
+        End Try
+
         Dim dteDate As New Date(2019, 7, 4, 8, 30, 15, 250)
         Dim dteBack As Date
         Assert.True(ConvertDateToSeconds("test", dteDate, dblSeconds))
