@@ -569,10 +569,10 @@ Module mdlGlobals
         Try
             strFileName = strFile
 
-            ' A name with a space must still carry an "@" timestamp prefix here, otherwise
-            ' ExtractTimestampPrefix returns False and so does this function.
+            ' A name with a space is reduced to the seconds before the first space. Only that part
+            ' is replaced, and the rest of the name is kept.
             If strFileName.Contains(" ") Then
-                If Not ExtractTimestampPrefix("mdlGlobals.ReplaceSecondsWithTimestamp", strFileName, strFileName) Then Return False
+                strFileName = strFileName.Substring(0, strFileName.IndexOf(" "))
             End If
 
             If strFileName.StartsWith("[") And strFileName.EndsWith("]") Then

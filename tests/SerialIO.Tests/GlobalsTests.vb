@@ -51,6 +51,8 @@ Public Class GlobalsTests
         Dim strFile As String = "[20180315@134502123] log.txt"
         Assert.True(ReplaceTimestampWithSeconds("test", strFile))
         Assert.Equal("[0006356702.123] log.txt", strFile)
+        Assert.True(ReplaceSecondsWithTimestamp("test", strFile))
+        Assert.Equal("[20180315@134502123] log.txt", strFile)
         strFile = "[no stamp] log.txt"
         Assert.False(ReplaceTimestampWithSeconds("test", strFile))
         Assert.Equal("[no stamp] log.txt", strFile)
