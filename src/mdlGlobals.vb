@@ -814,7 +814,7 @@ Module mdlGlobals
                                  strTimestamp.Substring(11, 2) & ":" &
                                  strTimestamp.Substring(13, 2) & "." &
                                  strTimestamp.Substring(15, 3))
-            ConvertDateToSeconds("mdlGlobals.ConvertTimestampToSeconds", dteDate, dblSeconds)
+            If Not ConvertDateToSeconds("mdlGlobals.ConvertTimestampToSeconds", dteDate, dblSeconds) Then Return False
             ' A trailing "-" marks the repeated hour. That instance is taken as one hour earlier
             ' than the plain text of the timestamp reads.
             If strTimestamp.EndsWith("-") Then dblSeconds = dblSeconds - 3600
@@ -844,7 +844,7 @@ Module mdlGlobals
             ' A "-" timestamp is moved back one hour by a round trip through seconds, because the
             ' parsed wall-clock text alone cannot tell the two instances of the hour apart.
             If strTimestamp.EndsWith("-") Then
-                ConvertDateToSeconds("mdlGlobals.ConvertTimestampToDate", dteDate, dblSeconds)   ' Convert the date to seconds
+                If Not ConvertDateToSeconds("mdlGlobals.ConvertTimestampToDate", dteDate, dblSeconds) Then Return False   ' Convert the date to seconds
                 dblSeconds = dblSeconds - 3600                                 ' Remove 1 hour for Daylight savings time
                 ConvertSecondsToDate("mdlGlobals.ConvertTimestampToDate", dblSeconds, dteDate)
             End If
