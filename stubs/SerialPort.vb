@@ -12,7 +12,7 @@ Namespace Global.System.IO.Ports
         Inherits ComponentModel.Component
 
         ' The port open on each device file. A reader thread blocked in Read is not woken when
-        ' its stream is closed and still takes the next chunk that arrives, so each reader hands
+        ' its port is closed and still takes the next chunk that arrives, so each reader hands
         ' what it reads to whichever port is open on its device now.
         Private Shared ReadOnly colOpenPorts As New Collections.Generic.Dictionary(Of String, SerialPort)
         ' One lock for each device file: its readers take turns, so its chunks are handed on in
