@@ -29,7 +29,7 @@ Public Class clsComPort
                 .Close()
             End With
             bolResult = True
-        Catch enfe As System.IO.IOException
+        Catch ex As System.IO.IOException
         Catch eInvalidOperation As InvalidOperationException
         Catch e As Exception
         End Try
@@ -71,9 +71,9 @@ Public Class clsComPort
             strTrueBuffer = ""
             ComPort.Open()
             bolResult = True
-        Catch enfe As Exception
+        Catch ex As Exception
             ' Errors are put in front of strError, so the newest message comes first.
-            strError = MODULENAME & ".Open:" & vbTab & enfe.Message & vbTab & strError
+            strError = MODULENAME & ".Open:" & vbTab & ex.Message & vbTab & strError
         End Try
 
         Return bolResult
@@ -88,8 +88,8 @@ Public Class clsComPort
             If ComPort.IsOpen Then ComPort.Close()
             ' Also returns True when the port was not open.
             bolResult = True
-        Catch enfe As System.IO.IOException
-            strError = MODULENAME & ".Close:" & vbTab & enfe.Message & vbTab & strError
+        Catch ex As System.IO.IOException
+            strError = MODULENAME & ".Close:" & vbTab & ex.Message & vbTab & strError
         End Try
 
         Return bolResult
@@ -157,11 +157,11 @@ Public Class clsComPort
             ' fails.
             ComPort.Write("X")
             Test = True
-        Catch enfe As System.IO.IOException
+        Catch ex As System.IO.IOException
             If ComPort.IsOpen Then
                 Try
                     ComPort.Close()
-                Catch enfenested As System.IO.IOException
+                Catch exnested As System.IO.IOException
                 Catch eInvalidOperationnested As System.InvalidOperationException
                 End Try
             End If
@@ -169,7 +169,7 @@ Public Class clsComPort
             If ComPort.IsOpen Then
                 Try
                     ComPort.Close()
-                Catch enfenested As System.IO.IOException
+                Catch exnested As System.IO.IOException
                 Catch eInvalidOperationnested As System.InvalidOperationException
                 End Try
             End If
