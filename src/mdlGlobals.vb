@@ -581,7 +581,7 @@ Module mdlGlobals
 
             If Not IsNumeric(strFileName) Then Return False
 
-            If Not ConvertSecondstoTimestamp("mdlGlobals.ReplaceSecondsWithTimestamp", strFileName, strTimestamp) Then Return False
+            If Not ConvertSecondsToTimestamp("mdlGlobals.ReplaceSecondsWithTimestamp", strFileName, strTimestamp) Then Return False
 
             strFile = strFile.Replace(strFileName, strTimestamp)
 
@@ -780,7 +780,7 @@ Module mdlGlobals
         End Try
     End Function
 
-    Public Function ConvertSecondstoTimestamp(ByRef strCalledFrom As String, ByVal dblSeconds As Double, ByRef strTimestamp As String) As Boolean
+    Public Function ConvertSecondsToTimestamp(ByRef strCalledFrom As String, ByVal dblSeconds As Double, ByRef strTimestamp As String) As Boolean
         Dim dteDate As Date
 
         Try

@@ -20,7 +20,7 @@ Public Class GlobalsTests
         Dim strTimestamp As String = ""
         Assert.True(ConvertTimestampToSeconds("test", "20180315@134502123", dblSeconds))
         Assert.Equal(6356702.123, dblSeconds, 3)
-        Assert.True(ConvertSecondstoTimestamp("test", dblSeconds, strTimestamp))
+        Assert.True(ConvertSecondsToTimestamp("test", dblSeconds, strTimestamp))
         Assert.Equal("20180315@134502123", strTimestamp)
         Assert.False(ConvertTimestampToSeconds("test", "2018-03-15 13:45", dblSeconds))
 
@@ -32,7 +32,7 @@ Public Class GlobalsTests
             TimeZoneInfo.ClearCachedData()
             Assert.True(ConvertTimestampToSeconds("test", "20180715@120000123", dblSeconds))
             Assert.Equal(16887600.123, dblSeconds, 3)
-            Assert.True(ConvertSecondstoTimestamp("test", dblSeconds, strTimestamp))
+            Assert.True(ConvertSecondsToTimestamp("test", dblSeconds, strTimestamp))
             Assert.Equal("20180715@120000123", strTimestamp)
         Finally
             Environment.SetEnvironmentVariable("TZ", strZone)
