@@ -982,7 +982,6 @@ Module mdlGlobals
         Dim strTimestamp As String = ""
         Dim strFile As String = ""
         Dim strSwapKey As String
-        Dim strSortValue As String
 
         Try
             strSortFiles = ""
